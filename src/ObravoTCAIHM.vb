@@ -138,7 +138,7 @@ Public Class ObravoTCAIHM
     Private Sub Enviar_Negado(ByVal Linha1 As String, ByVal Linha2 As String, ByVal tempo As Byte)
         Dim mensagem = Cfg_Mensagens(Linha1, Linha2)
 
-        Me._dado_enviado = "01;03;" & tempo.ToString("00") & ";" & mensagem.Linha1 & ";" & mensagem.Linha2 & ";00"
+        Me._dado_enviado = Me._Equip.Numero.ToString("00") & ";03;" & tempo.ToString("00") & ";" & mensagem.Linha1 & ";" & mensagem.Linha2 & ";00"
         Envia_Dados_Catraca(_dado_enviado)
     End Sub
 
@@ -506,7 +506,7 @@ Public Class ObravoTCAIHM
                 strSentidoBarras = "E"
             Case TiposParametros.tSentido.Saida
                 strSentidoBarras = "S"
-            Case TiposParametros.tSentido.Cacada
+            Case TiposParametros.tSentido.Controlado
                 strSentidoBarras = "C"
             Case Else
                 strSentidoBarras = "I"
@@ -572,6 +572,22 @@ Public Class ObravoTCAIHM
         Thread.Sleep(700)
 
         Enviar_Data_Hora()
+    End Sub
+
+    ''' <summary>
+    ''' Takes the equipment and opens its communication. Over TcpIP this does not return while
+    ''' connected, so callers run it on a thread of its own.
+    ''' </summary>
+    Public Sub Inicia_Comunicacao(ByVal Equipamento As stuEquipamento)
+        Me._Equip = Equipamento
+        If Equipamento.Comunicacao = TiposComunicacao.TipoComunicacao.TcpIP Then
+            objTCP = New clsTCP(Equipamento.IP, Equipamento.Numero)
+            objTCP.Comunica_Catraca()
+        Else
+            objPortaCOM.Numero_porta = Equipamento.Porta
+            objPortaCOM.Numero_Equipamento = Equipamento.Numero
+            objPortaCOM.Abre_Porta()
+        End If
     End Sub
 
     Public Sub Parar_Comunicacao()

@@ -1,7 +1,7 @@
 Imports System.IO
 Namespace My
    Partial Friend Class MyApplication
-        Public CaminhoSistema As String
+        Public CaminhoSistema As String = System.Windows.Forms.Application.StartupPath
 
         ''' <summary>
         ''' Appends to Log-Erros-IHM.txt under CaminhoSistema, creating the file if needed; each
