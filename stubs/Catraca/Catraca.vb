@@ -25,24 +25,16 @@ Public Class Catraca
         t.Start()
     End Sub
 
-    Public Sub Para()
-        ouvinte.Stop()
-    End Sub
-
     Private Sub Aceita()
-        Try
-            Do
-                Dim cliente As TcpClient = ouvinte.AcceptTcpClient()
-                RaiseEvent Conectou(cliente.Client.RemoteEndPoint.ToString())
-                Dim fluxo As NetworkStream = cliente.GetStream()
-                conexao = fluxo
-                Dim t As New Thread(Sub() Atende(fluxo))
-                t.IsBackground = True
-                t.Start()
-            Loop
-        Catch ex As SocketException
-            ' Para closed the listener.
-        End Try
+        Do
+            Dim cliente As TcpClient = ouvinte.AcceptTcpClient()
+            RaiseEvent Conectou(cliente.Client.RemoteEndPoint.ToString())
+            Dim fluxo As NetworkStream = cliente.GetStream()
+            conexao = fluxo
+            Dim t As New Thread(Sub() Atende(fluxo))
+            t.IsBackground = True
+            t.Start()
+        Loop
     End Sub
 
     Private Sub Atende(ByVal fluxo As NetworkStream)

@@ -32,21 +32,13 @@ Public Class Servico
         t.Start()
     End Sub
 
-    Public Sub Para()
-        ouvinte.Stop()
-    End Sub
-
     Private Sub Aceita()
-        Try
-            Do
-                Dim fluxo As NetworkStream = ouvinte.AcceptTcpClient().GetStream()
-                Dim t As New Thread(Sub() Atende(fluxo))
-                t.IsBackground = True
-                t.Start()
-            Loop
-        Catch ex As SocketException
-            ' Para closed the listener.
-        End Try
+        Do
+            Dim fluxo As NetworkStream = ouvinte.AcceptTcpClient().GetStream()
+            Dim t As New Thread(Sub() Atende(fluxo))
+            t.IsBackground = True
+            t.Start()
+        Loop
     End Sub
 
     Private Sub Atende(ByVal fluxo As NetworkStream)
@@ -70,6 +62,8 @@ Public Class Servico
             RaiseEvent Informou("Giro: " & Mensagem)
         ElseIf Mensagem = "TECIHM IMPORTARREGISTROS" Then
             Dim registros As String() = File.ReadAllLines(arquivoRegistros)
+            ' A file that shrank was made anew, so all of it is new.
+            If importados > registros.Length Then importados = 0
             For i As Integer = importados To registros.Length - 1
                 RaiseEvent Informou("Importado: " & registros(i))
             Next
