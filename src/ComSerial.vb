@@ -90,7 +90,8 @@ Class ComSerial
                 If _dado_enviado.Length > 4 Then
                     If i = 170 Then
                         RaiseEvent Dados_Recebidos(sBuffer)
-                        Exit While
+                        sBuffer = ""
+                        Exit Sub
                     End If
                 Else : Exit While
                 End If

@@ -243,7 +243,8 @@ Public Class ObravoTCAIHM
 
                 Dim sAcesso As String = "TECIHM GIROU;" & Dados_Comando.Substring(2, 1) & ";" & Me._Equip.Numero.ToString("00")
 
-                ' Sends on the service socket without calling Conecta_no_Servico first.
+                ' Connects first when no access request has yet, or the service closed the connection.
+                Conecta_no_Servico()
                 Me.snd.Send(Encoding.ASCII.GetBytes(sAcesso))
 
             End If
@@ -382,7 +383,7 @@ Public Class ObravoTCAIHM
                 ' answers by connecting back to port 3109.
                 sndREC.Start()
 
-                If Not snd.Connected Then
+                If Not snd.Connected OrElse snd.Poll(0, SelectMode.SelectRead) Then
                     Do Until Conecta_no_Servico()
 
                     Loop
@@ -436,6 +437,8 @@ Public Class ObravoTCAIHM
                 GC.Collect()
 
             Catch ex As Exception
+                If objServidor IsNot Nothing Then objServidor.Close()
+                sndREC.Stop()
                 RaiseEvent Erro_Ocorrido("Erro ao solicitar um acesso ao Serviço Online.")
                 Exit Sub
             End Try
@@ -445,14 +448,17 @@ Public Class ObravoTCAIHM
 
     End Sub
     ''' <summary>
-    ''' Connects at most once per call and returns False on any exception. Callers retry in a loop
-    ''' with no delay, blocking until the service accepts.
+    ''' Connects at most once per call, on a new socket, and returns False on any exception. The
+    ''' service writes nothing on this connection, so a socket that polls readable was closed by it.
+    ''' Callers retry in a loop with no delay, blocking until the service accepts.
     ''' </summary>
     Private Function Conecta_no_Servico() As Boolean
         Try
-            If snd.Connected Then
+            If snd.Connected AndAlso Not snd.Poll(0, SelectMode.SelectRead) Then
                 Return True
             Else
+                snd.Close()
+                snd = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.IP)
                 snd.Connect("127.0.0.1", 3103)
                 ' ProcessaAcesso writes through this stream, while other paths use snd.Send
                 ' directly.
@@ -615,7 +621,6 @@ Public Class ObravoTCAIHM
 
             Dim reqOFF() As String = {}
             Dim qtdeOff As Byte
-            Dim arquivo As StreamWriter
             ' LastIndexOf goes into a Byte, so a missing ';' (-1) or one past index 255 throws
             ' here and the batch is only logged.
             qtdeOff = Registros.LastIndexOf(";"c)
@@ -633,6 +638,7 @@ Public Class ObravoTCAIHM
                 ' minute 24-25, channel 28, direction 29.
                 reqOFF(item) = Registros.Substring(i + 1, 30)
                 With acesso(item)
+                    .Numero_Terminal = Me._Equip.Numero
                     .Cracha = reqOFF(item).Substring(0, 16)
                     .Dia = reqOFF(item).Substring(16, 2)
                     .Mes = reqOFF(item).Substring(18, 2)
@@ -654,17 +660,17 @@ Public Class ObravoTCAIHM
             Else
                 s = "\"
             End If
-            arquivo = New StreamWriter(Application.StartupPath & s & "registros.txt", True)
-            For i As Integer = 0 To acesso.Length - 1
-                With acesso(i)
-                    ' Line format: date, time with seconds 00, direction, badge left-padded with
-                    ' zeros to 20, terminal + 1, -1.
-                    arquivo.WriteLine(CDate(.Dia & "/" & .Mes & "/" & CInt(.Ano)).ToString("dd/MM/yyyy") & " " & .Hora.ToString("00") & ":" & .Minuto.ToString("00") & ":00 " & .Sentido & " " & .Cracha.PadLeft(20, "0") & " " & (.Numero_Terminal + 1).ToString("00") & " -1")
+            Using arquivo As New StreamWriter(Application.StartupPath & s & "registros.txt", True)
+                For i As Integer = 0 To acesso.Length - 1
+                    With acesso(i)
+                        ' Line format: date, time with seconds 00, direction, badge left-padded with
+                        ' zeros to 20, terminal, -1.
+                        arquivo.WriteLine(CDate(.Dia & "/" & .Mes & "/" & CInt(.Ano)).ToString("dd/MM/yyyy") & " " & .Hora.ToString("00") & ":" & .Minuto.ToString("00") & ":00 " & .Sentido & " " & .Cracha.PadLeft(20, "0") & " " & .Numero_Terminal.ToString("00") & " -1")
 
-                End With
-            Next
+                    End With
+                Next
+            End Using
 
-            arquivo.Close()
             Thread.Sleep(200)
             Try
                 Dim sEnviar As String

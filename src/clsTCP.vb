@@ -73,6 +73,7 @@ Class clsTCP
             End While
             vezes = 0
             While stream.DataAvailable
+                Array.Clear(dadosRecebidos, 0, dadosRecebidos.Length)
                 stream.Read(dadosRecebidos, 0, dadosRecebidos.Length)
                 For i = 0 To dadosRecebidos.Length - 1
                     ' Zero bytes are skipped, so the unused tail of the buffer adds nothing to the
@@ -91,7 +92,7 @@ Class clsTCP
                 End If
             End While
 
-            If strRetorno.Length > 4 Then
+            If strRetorno.Length > 4 AndAlso Dados.Length > 4 Then
                 ' The offline-records command is recognised by "13" at positions 3-4, e.g.
                 ' "01;13;".
                 If Dados.Substring(3, 2) = "13" Then
@@ -118,6 +119,7 @@ Class clsTCP
     Public Sub Comunica_Catraca()
 
         Dim tmp As Byte = 0
+Inicio:
         Try
             ' Retries without limit, so this blocks until the device accepts a connection.
             While FazConexao() = False
@@ -126,18 +128,19 @@ Class clsTCP
             While _fechar = False
                 Dim InicioLeitura As Date = Now
                 tmp = 0
-                ' Blocks until data arrives, so the Close flag is only checked after the next
-                ' message.
-                While Not stream.DataAvailable
+                ' Waits until data arrives or Close is called.
+                While Not stream.DataAvailable AndAlso Not _fechar
                     Application.DoEvents()
                     Thread.Sleep(10)
                 End While
+                If _fechar Then Exit While
                 'Espera Chegada de reposta completa
 
                 Dim dadosRecebidos(meu_socket.ReceiveBufferSize) As Byte
                 Dim strRetorno As String = ""
 
                 While stream.DataAvailable
+                    Array.Clear(dadosRecebidos, 0, dadosRecebidos.Length)
                     stream.Read(dadosRecebidos, 0, dadosRecebidos.Length)
                     Application.DoEvents()
                     Processa = False
@@ -186,11 +189,12 @@ Class clsTCP
                 End If
             End While
 
+            meu_socket.Close()
             System.GC.Collect()
         Catch ex As Exception
-            ' Any failure is logged and listening restarts through a recursive call.
+            ' Any failure is logged and listening starts again from the top.
             My.Application.Grava_Log_Erro(New Exception("ONLINE - Erro ocorrido em tempo de execução." & vbNewLine & ex.Message, ex.InnerException))
-            Call Comunica_Catraca()
+            GoTo Inicio
         End Try
 
     End Sub
@@ -208,6 +212,7 @@ Class clsTCP
                 executa = True
             End If
             If executa Then
+                If Not IsNothing(meu_socket) Then meu_socket.Close()
                 meu_socket = New System.Net.Sockets.Socket(System.Net.Sockets.AddressFamily.InterNetwork, System.Net.Sockets.SocketType.Stream, System.Net.Sockets.ProtocolType.IP)
                 meu_socket.Connect(_ip, _porta_equip)
                 Thread.Sleep(150)

@@ -10,6 +10,21 @@ Public Class AcessoTests
             Assert.Equal("02;02;E;05;Acesso liberado ;Bem-vindo       ;", Recebido())
             Envia_da_Catraca("02;09;2;?0000000000009999;S;16;12;26;08;07")
             Assert.Equal("02;03;05;Acesso negado   ;Nao cadastrado  ;00", Recebido())
+            ' In parts, the second shorter than the first.
+            Envia_da_Catraca(Liberado.Substring(0, 20), Liberado.Substring(20, 12), Liberado.Substring(32))
+            Assert.Equal("02;02;E;05;Acesso liberado ;Bem-vindo       ;", Recebido())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Acesso_Depois_que_o_Servico_Fecha_a_Conexao()
+        Using tela = Abre_Tela()
+            Envia_da_Catraca(Liberado)
+            Informado()
+            Recebido()
+            Servico.Fecha_Conexoes()
+            Envia_da_Catraca(Liberado)
+            Assert.Equal("02;02;E;05;Acesso liberado ;Bem-vindo       ;", Recebido())
         End Using
     End Sub
 
@@ -33,9 +48,11 @@ Public Class AcessoTests
         Using tela = Abre_Tela()
             Envia_da_Catraca("$")
             Assert.Equal("$", Recebido())
+            ' The turnstile answers the $ probe.
+            Envia_da_Catraca("02;00;")
             Assert.Equal("02;13;" & StrDup(39, "0"), Recebido())
-            Assert.Equal("Importado: 16/12/2026 09:30:00 E 00000000000000001234 01 -1", Informado())
-            Assert.Equal("Importado: 16/12/2026 17:45:00 S 00000000000000005678 01 -1", Informado())
+            Assert.Equal("Importado: 16/12/2026 09:30:00 E 00000000000000001234 02 -1", Informado())
+            Assert.Equal("Importado: 16/12/2026 17:45:00 S 00000000000000005678 02 -1", Informado())
             Assert.Equal(2, File.ReadAllLines(Registros).Length)
             Assert.Equal("$", Recebido())
             Assert.StartsWith("02;01;", Recebido())

@@ -10,26 +10,30 @@ Public Module Bancada
     Public ReadOnly ArquivoCatraca As String = Path.GetTempFileName()
     Public ReadOnly Registros As String = Path.Combine(Application.StartupPath, "registros.txt")
     Private ReadOnly catraca As New Stubs.Catraca("127.0.0.1", ArquivoCatraca)
-    Private ReadOnly servico As New Stubs.Servico(Registros, {"1234"})
+    Public ReadOnly Servico As New Stubs.Servico(Registros, {"1234"})
     Private ReadOnly recebidos As New BlockingCollection(Of String)
     Private ReadOnly informados As New BlockingCollection(Of String)
 
     Sub New()
         AddHandler catraca.Conectou, Sub(endereco) recebidos.Add("conexão")
         AddHandler catraca.Recebeu, AddressOf recebidos.Add
-        AddHandler servico.Informou, AddressOf informados.Add
+        AddHandler Servico.Informou, AddressOf informados.Add
         catraca.Inicia()
-        servico.Inicia()
+        Servico.Inicia()
     End Sub
 
     ''' <summary>
     ''' The turnstile sends Quadro after a pause, as a person passing makes one: the program goes
     ''' on reading the answer to its last command for a moment after it came, and takes a frame
-    ''' that comes then as part of that answer.
+    ''' that comes then as part of that answer. A frame given in parts goes one part each 100 ms.
     ''' </summary>
-    Public Sub Envia_da_Catraca(ByVal Quadro As String)
+    Public Sub Envia_da_Catraca(ByVal ParamArray Partes As String())
         Threading.Thread.Sleep(1000)
-        catraca.Envia(Quadro)
+        For i As Integer = 0 To Partes.Length - 2
+            catraca.Envia(Partes(i), True)
+            Threading.Thread.Sleep(100)
+        Next
+        catraca.Envia(Partes.Last())
     End Sub
 
     ''' <summary>

@@ -1,9 +1,9 @@
 ' Stand-in for the turnstile (catraca), a device that is not rebuilt here. It listens on port 2051
 ' and takes a new connection whenever the program connects again, prints every command it
 ' receives and answers it with its first six characters and CR; NN;13; is answered with the
-' records of the file named on the command line (one 30-character record a line) ended by byte
-' 0xAA. Each line typed on its standard input goes to the program as a frame ended by CR, a lone
-' $ as it is.
+' records of the file named on the command line (one 30-character record a line), each sent on its
+' own after a pause, ended by byte 0xAA. Each line typed on its standard input goes to the program
+' as a frame ended by CR, a lone $ as it is.
 ' Use: Catraca.exe <records file> [address, 127.0.0.1 by default]
 Public Class Catraca
     Public Event Conectou(ByVal Endereco As String)
@@ -51,7 +51,12 @@ Public Class Catraca
                     If comando.Length < 6 Then Continue For
                     Dim resposta As New List(Of Byte)(Encoding.ASCII.GetBytes(comando.Substring(0, 6)))
                     If comando.Substring(3, 3) = "13;" Then
-                        resposta.AddRange(Encoding.ASCII.GetBytes(String.Concat(File.ReadAllLines(arquivoRegistros))))
+                        For Each registro As String In File.ReadAllLines(arquivoRegistros)
+                            resposta.AddRange(Encoding.ASCII.GetBytes(registro))
+                            fluxo.Write(resposta.ToArray(), 0, resposta.Count)
+                            resposta.Clear()
+                            Thread.Sleep(200)
+                        Next
                         resposta.Add(&HAA)
                     Else
                         resposta.Add(13)
@@ -64,8 +69,11 @@ Public Class Catraca
         End Try
     End Sub
 
-    Public Sub Envia(ByVal Quadro As String)
-        If Quadro <> "$" Then Quadro &= vbCr
+    ''' <summary>
+    ''' Sends Quadro and CR; a lone $, or a part of a frame (Parte), goes as it is.
+    ''' </summary>
+    Public Sub Envia(ByVal Quadro As String, Optional ByVal Parte As Boolean = False)
+        If Quadro <> "$" AndAlso Not Parte Then Quadro &= vbCr
         conexao.Write(Encoding.ASCII.GetBytes(Quadro), 0, Quadro.Length)
     End Sub
 

@@ -12,6 +12,7 @@ Public Class Servico
     Private ReadOnly arquivoRegistros As String
     Private ReadOnly liberados As String()
     Private importados As Integer
+    Private ReadOnly conexoes As New List(Of Socket)
 
     Public Sub New(ByVal ArquivoRegistros As String, ByVal Liberados As String())
         Me.arquivoRegistros = ArquivoRegistros
@@ -34,11 +35,23 @@ Public Class Servico
 
     Private Sub Aceita()
         Do
-            Dim fluxo As NetworkStream = ouvinte.AcceptTcpClient().GetStream()
+            Dim cliente As TcpClient = ouvinte.AcceptTcpClient()
+            conexoes.Add(cliente.Client)
+            Dim fluxo As NetworkStream = cliente.GetStream()
             Dim t As New Thread(Sub() Atende(fluxo))
             t.IsBackground = True
             t.Start()
         Loop
+    End Sub
+
+    ''' <summary>
+    ''' Closes the program's connections, as the service does when it restarts.
+    ''' </summary>
+    Public Sub Fecha_Conexoes()
+        For Each conexao As Socket In conexoes.ToArray()
+            conexao.Shutdown(SocketShutdown.Both)
+        Next
+        conexoes.Clear()
     End Sub
 
     Private Sub Atende(ByVal fluxo As NetworkStream)
