@@ -33,10 +33,10 @@ Public Class ObravoTCAIHM
         End Get
     End Property
 
-    Private _trafegou() As String = {}
+    Private _resposta_acesso() As String = {}
     Public WriteOnly Property Resposta_Acesso As String()
         Set(ByVal value As String())
-            Me._trafegou = value
+            Me._resposta_acesso = value
         End Set
     End Property
     Public ReadOnly Property ModoComunicacao As Obravo.TiposComunicacao.TipoComunicacao
@@ -146,7 +146,7 @@ Public Class ObravoTCAIHM
     ''' An empty input becomes 16 spaces. Accented letters map by position between two 45-character
     ''' strings, which must stay the same length and aligned. InStr is 1-based, hence the -1.
     ''' </summary>
-    Public Function Retira_Caracteres_Nao_Suportadods(ByVal strAFiltrar As String) As String
+    Public Function Retira_Caracteres_Nao_Suportados(ByVal strAFiltrar As String) As String
         If strAFiltrar = "" Then
             strAFiltrar = StrDup(16, " ")
         End If
@@ -171,8 +171,8 @@ Public Class ObravoTCAIHM
     Private Function Cfg_Mensagens(ByVal Linha1 As String, ByVal Linha2 As String) As TecTiposMensagens.Display
 
         ' PadRight only pads; a line longer than 16 characters is sent as is.
-        Linha1 = Retira_Caracteres_Nao_Suportadods(Linha1).PadRight(16, " ")
-        Linha2 = Retira_Caracteres_Nao_Suportadods(Linha2).PadRight(16, " ")
+        Linha1 = Retira_Caracteres_Nao_Suportados(Linha1).PadRight(16, " ")
+        Linha2 = Retira_Caracteres_Nao_Suportados(Linha2).PadRight(16, " ")
         Cfg_Mensagens.Linha1 = Linha1
         Cfg_Mensagens.Linha2 = Linha2
     End Function
@@ -475,7 +475,7 @@ Public Class ObravoTCAIHM
         'Definição dos sentidos do Teclado e Sensores
         Dim Comando As String = String.Empty
         Dim strSentidoTeclado As String = String.Empty
-        Dim strSentidoSensorLeituraFronteiras As String = String.Empty
+        Dim strSentidoSensorProximidade As String = String.Empty
         Dim strSentidoSensorBiometria As String = String.Empty
         Dim strSentidoBarras As String = String.Empty
         Dim strSentidoGirador As String = "E"
@@ -491,11 +491,11 @@ Public Class ObravoTCAIHM
 
         Select Case stuConfig.Sentido_Proximidade
             Case TiposParametros.tSentido.Entrada
-                strSentidoSensorLeituraFronteiras = "E"
+                strSentidoSensorProximidade = "E"
             Case TiposParametros.tSentido.Saida
-                strSentidoSensorLeituraFronteiras = "S"
+                strSentidoSensorProximidade = "S"
             Case Else
-                strSentidoSensorLeituraFronteiras = "I"
+                strSentidoSensorProximidade = "I"
         End Select
 
         Select Case stuConfig.Sentido_Biometrico
@@ -524,7 +524,7 @@ Public Class ObravoTCAIHM
         'FIM DA Definição dos sentidos do Teclado e Sensores
         Comando = Me._Equip.Numero.ToString("00") & ";07;" & CInt(stuConfig.Leitor_Teclado) & ";" & strSentidoTeclado & _
                   ";" & CInt(stuConfig.Leitor_Barras) & ";" & strSentidoBarras & ";" & CInt(stuConfig.Leitor_Proximidade) & _
-                  ";" & strSentidoSensorLeituraFronteiras & ";" & CInt(stuConfig.Leitor_Biometrico) & ";" & _
+                  ";" & strSentidoSensorProximidade & ";" & CInt(stuConfig.Leitor_Biometrico) & ";" & _
                   strSentidoSensorBiometria & ";" & strSentidoGirador & ";" & CInt(stuConfig.Padrao_Codigo_Barras) & ";" & _
                   stuConfig.Quantidade_Digitos.ToString("00") & ";" & stuConfig.Senha_Equipamento & ";" & CInt(stuConfig.Bloquear_Braco_Quando_Conexao_Inoperante) & ";" & _
                   CInt(stuConfig.Bloquear_Braco_Quando_Memoria_Cheia) & ";" & stuConfig.Tempo_Acesso_Sem_Conexao.ToString("00") & ";" & CInt(stuConfig.Usar_Urna)
@@ -620,17 +620,17 @@ Public Class ObravoTCAIHM
             End If
 
             Dim reqOFF() As String = {}
-            Dim qtdeOff As Byte
+            Dim inicioOff As Byte
             ' LastIndexOf goes into a Byte, so a missing ';' (-1) or one past index 255 throws
             ' here and the batch is only logged.
-            qtdeOff = Registros.LastIndexOf(";"c)
+            inicioOff = Registros.LastIndexOf(";"c)
             Dim item As Integer = 0
             Dim acesso As Dados_Acesso() = {}
 
             ' Each offline record is 30 characters, starting right after the last ';' and ending
             ' just before the 'ª' terminator. With ';' at index 5 and 'ª' at 66, i takes 5 and 35,
             ' giving records at 6..35 and 36..65.
-            For i As Integer = qtdeOff To Registros.LastIndexOf("ª"c) - 2 Step 30
+            For i As Integer = inicioOff To Registros.LastIndexOf("ª"c) - 2 Step 30
 
                 ReDim Preserve reqOFF(reqOFF.Length), acesso(acesso.Length)
 

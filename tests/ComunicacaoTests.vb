@@ -73,8 +73,8 @@ Public Class ComunicacaoTests
     <Fact>
     Public Sub Retira_Caracteres_Nao_Suportados()
         Dim catraca As New ObravoTCAIHM
-        Assert.Equal(StrDup(16, " "), catraca.Retira_Caracteres_Nao_Suportadods(""))
-        Assert.Equal("aAeEiIoOuUcC Nao; 1", catraca.Retira_Caracteres_Nao_Suportadods("ãÁêËíÏõÖúÜçÇ Não; 1"))
+        Assert.Equal(StrDup(16, " "), catraca.Retira_Caracteres_Nao_Suportados(""))
+        Assert.Equal("aAeEiIoOuUcC Nao; 1", catraca.Retira_Caracteres_Nao_Suportados("ãÁêËíÏõÖúÜçÇ Não; 1"))
     End Sub
 
     <Fact>
