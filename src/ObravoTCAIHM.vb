@@ -284,14 +284,14 @@ Public Class ObravoTCAIHM
                 ' The command code sits at positions 3-4: "01;09;..." gives 9. Code 13 is offline
                 ' records, 9 an access request, 10 a turn result.
                 Select Case CInt(sBuffer.Substring(3, 2))
-                    Case 13
+                    Case tComandoEnvia.ColetaDados
                         Recebe_Registros_Off(sBuffer)
                         Reconecta_Equipamento()
 
-                    Case 9   'Acesso
+                    Case tComandoEnvia.AcessoOnline   'Acesso
                         ProcessaAcesso(sBuffer)
 
-                    Case 10
+                    Case tComandoEnvia.ConfirmacaoAcesso
                         ' 'G' at position 6 means the arm turned, and the character at 8 is passed
                         ' on. Otherwise the arm is locked with the timeout message.
                         If sBuffer.Substring(6, 1) = "G" Then
@@ -357,7 +357,7 @@ Public Class ObravoTCAIHM
         ' Kept so the release command turns the arm in the direction the badge was read.
         _sentido_liberar = acesso.Sentido
 
-        If acesso.Comando = 9 Then
+        If acesso.Comando = tComandoEnvia.AcessoOnline Then
             'Requisição de acesso!!
             Dim dataAcesso As Date = Now
 
