@@ -239,7 +239,7 @@ Public Class ObravoTCAIHM
             _primeira_conexao = False
             ' For turn results Dados_Comando is "G;x", so Substring(2, 1) is the turn indicator
             ' from the device frame.
-            If Dados_Comando.Length > 0 AndAlso Dados_Comando.ToString.Substring(0, 1) = "G" Then
+            If Dados_Comando.Length > 0 AndAlso Dados_Comando.Substring(0, 1) = "G" Then
 
                 Dim sAcesso As String = "TECIHM GIROU;" & Dados_Comando.Substring(2, 1) & ";" & Me._Equip.Numero.ToString("00")
 
@@ -331,7 +331,7 @@ Public Class ObravoTCAIHM
         Dim acesso As Dados_Acesso
 
         acesso.Numero_Terminal = Byte.Parse(sAcesso.Substring(0, 2))
-        acesso.Comando = Byte.Parse(sAcesso.ToString.Substring(3, 2))
+        acesso.Comando = Byte.Parse(sAcesso.Substring(3, 2))
 
         ' A channel digit outside 0-3 leaves Canal_Acesso at its default.
         Select Case Integer.Parse(sAcesso.Substring(6, 1))
@@ -392,8 +392,7 @@ Public Class ObravoTCAIHM
                 sEACESSO = "TECIHM;" & acesso.Numero_Terminal.ToString("00") & ";" & _
                        acesso.Cracha & ";" & acesso.Dia & "/" & acesso.Mes & "/" & acesso.Ano & _
                        ";" & acesso.Hora & ":" & acesso.Minuto & ";" & nSentido
-                eACESSO = New Byte(sEACESSO.Length - 1) {}
-                eACESSO = Encoding.ASCII.GetBytes(sEACESSO.ToCharArray)
+                eACESSO = Encoding.ASCII.GetBytes(sEACESSO)
                 stream.Write(eACESSO, 0, eACESSO.Length)
 
                 ' Blocks until the service connects back, then takes a single Read. The buffer is
@@ -682,8 +681,7 @@ Public Class ObravoTCAIHM
 
                 Loop
                 Dim Resposta As Byte()
-                Resposta = New Byte(sEnviar.Length - 1) {}
-                Resposta = Encoding.ASCII.GetBytes(sEnviar.ToCharArray)
+                Resposta = Encoding.ASCII.GetBytes(sEnviar)
                 snd.Send(Resposta)
             Catch ex As Exception
 

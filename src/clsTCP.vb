@@ -118,7 +118,6 @@ Class clsTCP
     End Sub
     Public Sub Comunica_Catraca()
 
-        Dim tmp As Byte = 0
 Inicio:
         Try
             ' Retries without limit, so this blocks until the device accepts a connection.
@@ -126,8 +125,6 @@ Inicio:
             End While
             Dim Processa As Boolean = False
             While _fechar = False
-                Dim InicioLeitura As Date = Now
-                tmp = 0
                 ' Waits until data arrives or Close is called.
                 While Not stream.DataAvailable AndAlso Not _fechar
                     Application.DoEvents()
